@@ -1,0 +1,60 @@
+Partial Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents cmbComPorts As System.Windows.Forms.ComboBox
+    Friend WithEvents btnConnect As System.Windows.Forms.Button
+    Friend WithEvents lblStatus As System.Windows.Forms.Label
+    Friend WithEvents grpParams As System.Windows.Forms.GroupBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents grpStreamData As System.Windows.Forms.GroupBox
+    Friend WithEvents lblCurrentPosition As System.Windows.Forms.Label
+    Friend WithEvents lblSpeed As System.Windows.Forms.Label
+    Friend WithEvents btnReadParams As System.Windows.Forms.Button
+    Friend WithEvents btnResetDefaults As System.Windows.Forms.Button
+    Friend WithEvents btnWriteParams As System.Windows.Forms.Button
+    Friend WithEvents StatusStrip1 As System.Windows.Forms.StatusStrip
+    Friend WithEvents StatusBar As System.Windows.Forms.ToolStripStatusLabel
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents tmrWriteEnd As System.Windows.Forms.Timer
+    Friend WithEvents btnMCommand As System.Windows.Forms.Button
+    Friend WithEvents txtMSteps As System.Windows.Forms.TextBox
+    Friend WithEvents btnNegM As System.Windows.Forms.Button
+    Friend WithEvents btnM1000 As System.Windows.Forms.Button
+    Friend WithEvents btnMN1000 As System.Windows.Forms.Button
+    Friend WithEvents btnM4000 As System.Windows.Forms.Button
+    Friend WithEvents btnMN4000 As System.Windows.Forms.Button
+    Friend WithEvents btnMN100 As System.Windows.Forms.Button
+    Friend WithEvents btnM100 As System.Windows.Forms.Button
+    Friend WithEvents btnGoHome As System.Windows.Forms.Button
+    Friend WithEvents BtnStop As System.Windows.Forms.Button
+    Friend WithEvents GrpModbus As System.Windows.Forms.GroupBox
+    Friend WithEvents MenuStrip1 As System.Windows.Forms.MenuStrip
+    Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents OpenSettingsFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveSettingsToFileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ParametersToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ReadParametersFromDriveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents WriteParametersToDriveToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents ResetParametersToDefaultToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents HelpToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents SaveDlg As System.Windows.Forms.SaveFileDialog
+    Friend WithEvents OpenDlg As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ctxMnu1 As System.Windows.Forms.ContextMenuStrip
+    Friend WithEvents cmbSpeedScale As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cmbPositionErrScale As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cmbEncoderPosScale As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cmbCurrentScale As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cmbGraphScale As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents ToolStripSeparator1 As System.Windows.Forms.ToolStripSeparator
+    Friend WithEvents mnuSaveGraph As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents lblDBG As System.Windows.Forms.Label
+    Friend WithEvents tmrTemp As System.Windows.Forms.Timer
+    Friend WithEvents PBoxRhinoMc As System.Windows.Forms.PictureBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+
+End Class
