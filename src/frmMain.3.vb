@@ -227,7 +227,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub PBoxVelneVex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PBoxVelneVex.Click
+    Private Sub PBoxVelneVex_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PBoxRhinoMc.Click
         Process.Start("http://www.motion-drives.example")
     End Sub
 
