@@ -136,10 +136,8 @@ Partial Class frmMain
         Me.GrpModbus.Controls.Add(Me.Label26)
         Me.GrpModbus.Controls.Add(Me.CmbSlaveAddress)
         Me.GrpModbus.Controls.Add(Me.BtnSearchAvailableSlaves)
-        Me.GrpModbus.Controls.Add(Me.BtnStopSearch)
         Me.GrpModbus.Controls.Add(Me.Label27)
         Me.GrpModbus.Controls.Add(Me.cmbAvailableSlaves)
-        Me.GrpModbus.Controls.Add(Me.lblSlaveSearchDisplay)
         Me.GrpModbus.Controls.Add(Me.Label28)
         Me.GrpModbus.Controls.Add(Me.CmbPollDelay)
         Me.GrpModbus.Location = New System.Drawing.Point(12, 30)
@@ -221,7 +219,7 @@ Partial Class frmMain
         '
         'BtnStopSearch
         '
-        Me.BtnStopSearch.Location = New System.Drawing.Point(276, 78)
+        Me.BtnStopSearch.Location = New System.Drawing.Point(288, 108)
         Me.BtnStopSearch.Name = "BtnStopSearch"
         Me.BtnStopSearch.Size = New System.Drawing.Size(86, 25)
         Me.BtnStopSearch.Text = "Stop Search"
@@ -245,7 +243,7 @@ Partial Class frmMain
         '
         'lblSlaveSearchDisplay
         '
-        Me.lblSlaveSearchDisplay.Location = New System.Drawing.Point(170, 114)
+        Me.lblSlaveSearchDisplay.Location = New System.Drawing.Point(182, 144)
         Me.lblSlaveSearchDisplay.Name = "lblSlaveSearchDisplay"
         Me.lblSlaveSearchDisplay.Text = ""
         Me.lblSlaveSearchDisplay.AutoSize = True
@@ -930,6 +928,8 @@ Partial Class frmMain
         'frmMain
         '
         Me.ClientSize = New System.Drawing.Size(784, 570)
+        Me.Controls.Add(Me.BtnStopSearch)
+        Me.Controls.Add(Me.lblSlaveSearchDisplay)
         Me.Controls.Add(Me.PBoxRhinoMc)
         Me.Controls.Add(Me.lblInputControlByte)
         Me.Controls.Add(Me.lblInputModeByte)

@@ -79,11 +79,47 @@ Public Module TestUi
         WaitFor(Function() Enumerable.Range(1, 7).All(Function(h) GlobalVars.SendOk(h)))
     End Sub
 
+    ''' <summary>Runs body on a connected frmMain, against a drive stand-in with these slave IDs and presets.</summary>
+    Public Sub WithDrive(args As String(), body As Action(Of Drive, frmMain))
+        OnUi(Sub()
+                 Dim drive As Drive = StartDrive(args)
+                 Dim form As frmMain = StartForm()
+                 Try
+                     Connect(form)
+                     body(drive, form)
+                 Finally
+                     form.Close()
+                 End Try
+             End Sub)
+    End Sub
+
+    ''' <summary>Raises a control's protected event method, such as OnKeyPress or OnMouseDown.</summary>
+    Public Sub Raise(control As Control, method As String, e As EventArgs)
+        GetType(Control).GetMethod(method, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(control, {e})
+    End Sub
+
+    Public Sub PressEnter(box As TextBox)
+        Raise(box, "OnKeyPress", New KeyPressEventArgs(ChrW(13)))
+    End Sub
+
+    ''' <summary>Does action once, from the message loop, as soon as condition holds; dispose to stop.</summary>
+    Public Function OnceTrue(condition As Func(Of Boolean), action As Action) As IDisposable
+        Dim timer As New System.Windows.Forms.Timer With {.Interval = 20}
+        AddHandler timer.Tick, Sub()
+                                   If condition() Then
+                                       timer.Stop()
+                                       action()
+                                   End If
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
     ''' <summary>
-    ''' Answers every message box shown while body runs by clicking the button captioned answer, and
-    ''' returns the boxes' texts.
+    ''' Answers every message box shown while body runs by clicking its first button captioned one of
+    ''' answers, and returns the boxes' texts.
     ''' </summary>
-    Public Function Answering(answer As String, body As Action) As List(Of String)
+    Public Function Answering(answers As String(), body As Action) As List(Of String)
         Dim texts As New List(Of String)
         Dim answered As New HashSet(Of Form)
         Using timer As New System.Windows.Forms.Timer With {.Interval = 50}
@@ -91,7 +127,7 @@ Public Module TestUi
                                        For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
                                            If answered.Add(box) Then
                                                texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
-                                               box.Controls.OfType(Of Button)().First(Function(b) b.Text = answer).PerformClick()
+                                               box.Controls.OfType(Of Button)().First(Function(b) answers.Contains(b.Text)).PerformClick()
                                            End If
                                        Next
                                    End Sub

@@ -118,7 +118,7 @@ Namespace AxMBAXPLib
         Private Shared ReadOnly Rates() As Integer = {300, 600, 1200, 2400, 4800, 9600, 14400, 19200, 38400, 56000, 57600, 115200, 128000, 256000}
 
         Private Class Request
-            Public Handle, Slave, FunctionCode, Start, Count, Rate, Value As Integer
+            Public Handle, Slave, FunctionCode, Start, Count, Rate, Value, Version, Failure As Integer
             Public Enabled, Once As Boolean
             Public Due As Date
         End Class
@@ -129,7 +129,7 @@ Namespace AxMBAXPLib
             Public Available As Func(Of Integer)
             Public Close As Action
             Public Open As Boolean = True
-            Public ReadOnly Results As New ConcurrentQueue(Of _DMbaxpEvents_ResultErrorEvent)
+            Public ReadOnly Results As New ConcurrentQueue(Of Request)
         End Class
 
         Public Event ResultOk(sender As Object, e As _DMbaxpEvents_ResultOkEvent)
@@ -232,6 +232,7 @@ Namespace AxMBAXPLib
                     .Start = start
                     .Count = count
                     .Rate = rate
+                    .Version += 1
                 End With
             End SyncLock
         End Sub
@@ -251,7 +252,8 @@ Namespace AxMBAXPLib
                     If request Is Nothing Then
                         Thread.Sleep(1)
                     Else
-                        link.Results.Enqueue(New _DMbaxpEvents_ResultErrorEvent(request.Handle, Transact(link, request)))
+                        request.Failure = Transact(link, request)
+                        link.Results.Enqueue(request)
                     End If
                 Loop
             Catch ex As Exception When Not link.Open
@@ -268,21 +270,25 @@ Namespace AxMBAXPLib
                         request.Once = False
                         request.Due = Date.Now.AddMilliseconds(request.Rate)
                         Return New Request With {.Handle = request.Handle, .Slave = request.Slave, .FunctionCode = request.FunctionCode,
-                            .Start = request.Start, .Count = request.Count, .Value = Register.Values(request.Handle, 0)}
+                            .Start = request.Start, .Count = request.Count, .Value = Register.Values(request.Handle, 0), .Version = request.Version}
                     End If
                 Next
             End SyncLock
             Return Nothing
         End Function
 
-        ''' <summary>The UI timer raises the finished requests' events, so they come on the UI thread.</summary>
+        ''' <summary>
+        ''' The UI timer raises the finished requests' events, so they come on the UI thread. A result
+        ''' for a handle that has been defined anew since it was sent is dropped.
+        ''' </summary>
         Private Sub Poller_Tick(sender As Object, e As EventArgs) Handles Poller.Tick
-            Dim result As _DMbaxpEvents_ResultErrorEvent = Nothing
+            Dim result As Request = Nothing
             While Current IsNot Nothing AndAlso Current.Results.TryDequeue(result)
-                If result.error = 0 Then
-                    RaiseEvent ResultOk(Me, New _DMbaxpEvents_ResultOkEvent(result.handle))
+                If result.Version <> Requests(result.Handle).Version Then Continue While
+                If result.Failure = 0 Then
+                    RaiseEvent ResultOk(Me, New _DMbaxpEvents_ResultOkEvent(result.Handle))
                 Else
-                    RaiseEvent ResultError(Me, result)
+                    RaiseEvent ResultError(Me, New _DMbaxpEvents_ResultErrorEvent(result.Handle, result.Failure))
                 End If
             End While
         End Sub
