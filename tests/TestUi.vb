@@ -56,9 +56,9 @@ Public Module TestUi
         Return Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) + "\AppData\Local\Rhino\2303\RhinoTuner2303Modbus\Settings.ini"
     End Function
 
-    ''' <summary>Shows a new frmMain as on a first start: no Settings.ini yet, start-up not finished.</summary>
-    Public Function StartForm() As frmMain
-        If File.Exists(SettingsPath()) Then File.Delete(SettingsPath())
+    ''' <summary>Shows a new frmMain as the program starts it: by default a first start, with no Settings.ini yet.</summary>
+    Public Function StartForm(Optional firstStart As Boolean = True) As frmMain
+        If firstStart AndAlso File.Exists(SettingsPath()) Then File.Delete(SettingsPath())
         GlobalVars.StartupFinished = False
         Dim form As New frmMain
         form.Show()
@@ -79,18 +79,25 @@ Public Module TestUi
         WaitFor(Function() Enumerable.Range(1, 7).All(Function(h) GlobalVars.SendOk(h)))
     End Sub
 
-    ''' <summary>Runs body on a connected frmMain, against a drive stand-in with these slave IDs and presets.</summary>
-    Public Sub WithDrive(args As String(), body As Action(Of Drive, frmMain))
+    ''' <summary>Runs body on a newly started frmMain, and closes it.</summary>
+    Public Sub WithForm(body As Action(Of frmMain))
         OnUi(Sub()
-                 Dim drive As Drive = StartDrive(args)
                  Dim form As frmMain = StartForm()
                  Try
-                     Connect(form)
-                     body(drive, form)
+                     body(form)
                  Finally
                      form.Close()
                  End Try
              End Sub)
+    End Sub
+
+    ''' <summary>Runs body on a connected frmMain, against a drive stand-in with these slave IDs and presets.</summary>
+    Public Sub WithDrive(args As String(), body As Action(Of Drive, frmMain))
+        Dim drive As Drive = StartDrive(args)
+        WithForm(Sub(form)
+                     Connect(form)
+                     body(drive, form)
+                 End Sub)
     End Sub
 
     ''' <summary>Raises a control's protected event method, such as OnKeyPress or OnMouseDown.</summary>
@@ -116,17 +123,18 @@ Public Module TestUi
     End Function
 
     ''' <summary>
-    ''' Answers every message box shown while body runs by clicking its first button captioned one of
-    ''' answers, and returns the boxes' texts.
+    ''' Answers every message box and file dialog shown while body runs by clicking its first button
+    ''' captioned one of answers, and returns the message boxes' texts.
     ''' </summary>
     Public Function Answering(answers As String(), body As Action) As List(Of String)
         Dim texts As New List(Of String)
         Dim answered As New HashSet(Of Form)
         Using timer As New System.Windows.Forms.Timer With {.Interval = 50}
             AddHandler timer.Tick, Sub()
-                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) f.GetType().Name = "MessageBoxForm").ToList()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) {"MessageBoxForm", "DialogForm"}.Contains(f.GetType().Name)).ToList()
                                            If answered.Add(box) Then
-                                               texts.Add(CStr(box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(box)))
+                                               Dim text As FieldInfo = box.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+                                               If text IsNot Nothing Then texts.Add(CStr(text.GetValue(box)))
                                                box.Controls.OfType(Of Button)().First(Function(b) answers.Contains(b.Text)).PerformClick()
                                            End If
                                        Next

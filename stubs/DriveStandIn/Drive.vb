@@ -74,7 +74,7 @@ Public Class Drive
     Public Function Answer(frame As Byte()) As Byte()
         If frame.Length < 4 Then Return Nothing
         Dim body As New List(Of Byte)(frame.Take(frame.Length - 2))
-        AddCrc(body)
+        AxMBAXPLib.AxMbaxp.AddCrc(body)
         If Not body.SequenceEqual(frame) Then Return Nothing
         SyncLock Slaves
             Dim id As Integer = frame(0)
@@ -97,7 +97,7 @@ Public Class Drive
                 reply = New List(Of Byte) From {frame(0), CByte(frame(1) Or &H80), If(functionCode = 3 OrElse functionCode = 6, CByte(2), CByte(1))}
             End If
             Console.WriteLine("slave " & id & " function " & functionCode & " register " & address & " value " & value)
-            AddCrc(reply)
+            AxMBAXPLib.AxMbaxp.AddCrc(reply)
             Return reply.ToArray()
         End SyncLock
     End Function
@@ -122,18 +122,5 @@ Public Class Drive
                 ' frmMain reads PI gain, lines per rotation and motion speed one register lower.
                 registers(address - 1) = value
         End Select
-    End Sub
-
-    ''' <summary>Appends the Modbus CRC-16 (polynomial A001, low byte first).</summary>
-    Private Shared Sub AddCrc(frame As List(Of Byte))
-        Dim crc As Integer = &HFFFF
-        For Each b As Byte In frame
-            crc = crc Xor b
-            For bit As Integer = 1 To 8
-                crc = If((crc And 1) <> 0, (crc >> 1) Xor &HA001, crc >> 1)
-            Next
-        Next
-        frame.Add(CByte(crc And 255))
-        frame.Add(CByte(crc >> 8))
     End Sub
 End Class
