@@ -157,8 +157,8 @@ Partial Public Class frmMain
         End If
         If e.handle = 7 Then
             Modbus.UpdateDisable(7)
-            TxtMotionAcceleration.Text = Modbus.Register(7, 0)
-            TxtMotionSpeed.Text = Modbus.Register(7, 1)
+            TxtMotionAcceleration.Text = Modbus.Register(7, 0) And 65535&
+            TxtMotionSpeed.Text = Modbus.Register(7, 1) And 65535&
         End If
 
     End Sub

@@ -239,9 +239,10 @@ Public Class DriveJobTests
                       form.TxtMotionAcceleration.Text = "65300"
                       form.BtnAccPlus.PerformClick()
                       Assert.Equal(65535, drive.Slaves(1)(12))
-                      form.TxtMotionAcceleration.Text = "1000"
+                      GlobalVars.SendOk(7) = False
+                      WaitFor(Function() GlobalVars.SendOk(7))
                       form.BtnAccMinus.PerformClick()
-                      Assert.Equal(500, drive.Slaves(1)(12))
+                      Assert.Equal(65035, drive.Slaves(1)(12))
                   End Sub)
     End Sub
 End Class
