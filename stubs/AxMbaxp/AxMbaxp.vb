@@ -355,15 +355,6 @@ Namespace AxMBAXPLib
             frame.Add(CByte(crc And 255))
             frame.Add(CByte(crc >> 8))
         End Sub
-
-        Protected Overrides Sub Dispose(disposing As Boolean)
-            If disposing Then
-                CloseConnection()
-                Poller.Dispose()
-            End If
-            MyBase.Dispose(disposing)
-        End Sub
-
     End Class
 
 End Namespace
