@@ -119,7 +119,7 @@ Namespace AxMBAXPLib
 
         Private Class Request
             Public Handle, Slave, FunctionCode, Start, Count, Rate, Value, Version, Failure As Integer
-            Public Enabled, Once As Boolean
+            Public Enabled, Once, Pending As Boolean
             Public Due As Date
         End Class
 
@@ -162,6 +162,11 @@ Namespace AxMBAXPLib
                     Current = New Link With {.Stream = port.BaseStream, .Available = Function() port.BytesToRead, .Close = AddressOf port.Close}
                 End If
                 LastError = 0
+                SyncLock Requests
+                    For Each request As Request In Requests.Where(Function(r) r IsNot Nothing)
+                        request.Pending = False
+                    Next
+                End SyncLock
                 Dim opened As Link = Current
                 Dim worker As New Thread(Sub() Work(opened)) With {.IsBackground = True}
                 worker.Start()
@@ -260,14 +265,18 @@ Namespace AxMBAXPLib
             End Try
         End Sub
 
-        ''' <summary>A copy of the next due request, with the value to write; Nothing if none is due.</summary>
+        ''' <summary>
+        ''' A copy of the next due request, with the value to write; Nothing if none is due. A handle is
+        ''' not sent again while its last result has not been raised.
+        ''' </summary>
         Private Function NextDue() As Request
             SyncLock Requests
                 For n As Integer = 1 To Requests.Length
                     LastHandle = (LastHandle + 1) Mod Requests.Length
                     Dim request As Request = Requests(LastHandle)
-                    If request IsNot Nothing AndAlso (request.Once OrElse (request.Enabled AndAlso Date.Now >= request.Due)) Then
+                    If request IsNot Nothing AndAlso Not request.Pending AndAlso (request.Once OrElse (request.Enabled AndAlso Date.Now >= request.Due)) Then
                         request.Once = False
+                        request.Pending = True
                         request.Due = Date.Now.AddMilliseconds(request.Rate)
                         Return New Request With {.Handle = request.Handle, .Slave = request.Slave, .FunctionCode = request.FunctionCode,
                             .Start = request.Start, .Count = request.Count, .Value = Register.Values(request.Handle, 0), .Version = request.Version}
@@ -284,6 +293,9 @@ Namespace AxMBAXPLib
         Private Sub Poller_Tick(sender As Object, e As EventArgs) Handles Poller.Tick
             Dim result As Request = Nothing
             While Current IsNot Nothing AndAlso Current.Results.TryDequeue(result)
+                SyncLock Requests
+                    Requests(result.Handle).Pending = False
+                End SyncLock
                 If result.Version <> Requests(result.Handle).Version Then Continue While
                 If result.Failure = 0 Then
                     RaiseEvent ResultOk(Me, New _DMbaxpEvents_ResultOkEvent(result.Handle))
