@@ -45,6 +45,8 @@ Partial Public Class frmMain
         If e.handle = 2 Then
             GlobalVars.Speed = Modbus.Register(2, 0)
             lblSpeed.Text = GlobalVars.Speed
+            ' Register 25 is the motion status; only its low byte is kept.
+            GlobalVars.MotionStatus = Modbus.Register(2, 1) And "&HFF"
 
             ' A speed reading of -1 makes ModbusConfigs set up all seven read handles again.
             If GlobalVars.Speed = -1 Then

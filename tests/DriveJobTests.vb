@@ -189,12 +189,15 @@ Public Class DriveJobTests
                       form.btnM4000.PerformClick()
                       WaitFor(Function() form.lblCurrentPosition.Text = "4900")
 
-                      GlobalVars.MotionStatus = 0
+                      drive.Slaves(1)(25) = 0
+                      WaitFor(Function() GlobalVars.MotionStatus = 0)
                       form.txtMSteps.Text = "50"
-                      Using OnceTrue(Function() form.lblCurrentPosition.Text = "4950", Sub() GlobalVars.MotionStatus = 4)
+                      Dim deadline As Date = Date.Now.AddSeconds(10)
+                      Using OnceTrue(Function() Date.Now > deadline, Sub() form.Close())
                           form.btnMCommand.PerformClick()
                       End Using
-                      Assert.Equal("4950", form.lblCurrentPosition.Text)
+                      Assert.False(form.IsDisposed, "Move + waited until the form closed")
+                      WaitFor(Function() form.lblCurrentPosition.Text = "4950")
 
                       drive.Slaves(1)(24) = 5
                       WaitFor(Function() form.lblSpeed.Text = "5")

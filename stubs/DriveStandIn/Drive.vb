@@ -1,6 +1,8 @@
 ' Stand-in for the servo drive, which is a device and is not rebuilt. It listens on a TCP port on
 ' 127.0.0.1 and answers the Modbus RTU frames that the Modbus control stand-in sends there, for one or
 ' more slave IDs, each with holding registers 0-31. It keeps the register map that frmMain uses.
+' A move is done at once: writing 0x0201 to register 2 moves to the target and sets register 25, the
+' motion status, to 4 (done); before that register 25 holds 0 or its preset.
 '   DriveStandIn <port> <slave ID>... [register=value]...
 Imports System.Net
 Imports System.Net.Sockets
@@ -114,6 +116,7 @@ Public Class Drive
                 If value = &H201 Then
                     registers(20) = registers(16)
                     registers(21) = registers(18)
+                    registers(25) = 4
                 ElseIf value = &H800 Then
                     registers(20) = 0
                     registers(21) = 0
