@@ -37,7 +37,7 @@ Partial Public Class frmMain
 
             ' Readings above 2147483647 are shown as negative positions.
             If GlobalVars.CurrentPosition > 2147483647 Then
-                GlobalVars.CurrentPosition = (4294967295 - GlobalVars.CurrentPosition) * -1
+                GlobalVars.CurrentPosition = GlobalVars.CurrentPosition - 4294967296
             End If
             lblCurrentPosition.Text = GlobalVars.CurrentPosition
 
@@ -166,9 +166,10 @@ Partial Public Class frmMain
     End Sub
 
     Sub ControlBmpToFile(control As Control, file As String)
-        Dim img As New Bitmap(control.Width, control.Height)
-        control.DrawToBitmap(img, control.DisplayRectangle)
-        img.Save(file, System.Drawing.Imaging.ImageFormat.Jpeg)
+        Using img As New Bitmap(control.Width, control.Height)
+            control.DrawToBitmap(img, control.DisplayRectangle)
+            img.Save(file, System.Drawing.Imaging.ImageFormat.Jpeg)
+        End Using
     End Sub
 
     Private Sub RefreshPorts()
@@ -398,8 +399,8 @@ Partial Public Class frmMain
             Dim k As Short = 100
             System.Threading.Thread.Sleep(k)
 
-            ' Each write overwrites this flag, so the register 0 write below depends only on the
-            ' Slave ID write. Earlier failures appear only in WriteSummary.
+            ' Each write overwrites this flag, so the register 0 write below also checks
+            ' WriteSummary, where every failed write is listed.
             Dim WriteSuccessFlag As Boolean = False
             Dim WriteSummary = ""
 
@@ -531,7 +532,7 @@ Partial Public Class frmMain
 
                 System.Threading.Thread.Sleep(k)
 
-                If WriteSuccessFlag Then
+                If WriteSuccessFlag And Not WriteSummary.Contains("Fail") Then
                     GlobalVars.X = Modbus.PresetSingleRegister(8, GlobalVars.Current_Slave_ID, 0, 1)
                     ' The slave ID goes in the high byte and FF in the low byte, e.g. ID 3 gives
                     ' hex 3FF, 1023.

@@ -202,11 +202,10 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
-        Dim objReader As System.IO.StreamWriter
         Try
-            objReader = New System.IO.StreamWriter(FullPath)
-            objReader.Write(strData)
-            objReader.Close()
+            Using objReader As New System.IO.StreamWriter(FullPath)
+                objReader.Write(strData)
+            End Using
             bAns = True
         Catch Ex As Exception
             bAns = False
@@ -217,12 +216,12 @@ Partial Public Class frmMain
 
     Private Sub cmbComPorts_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbComPorts.Click
         ' This keeps the current choice across the port refresh. If that port is gone, the first
-        ' listed port is chosen.
-        Dim TempCom As String = cmbComPorts.SelectedItem.ToString
+        ' listed port is chosen, when there is one.
+        Dim TempCom As String = cmbComPorts.Text
         RefreshPorts()
         If cmbComPorts.Items.Contains(TempCom) Then
             cmbComPorts.SelectedItem = TempCom
-        Else
+        ElseIf cmbComPorts.Items.Count > 0 Then
             cmbComPorts.SelectedIndex = 0
         End If
     End Sub

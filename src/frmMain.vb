@@ -16,9 +16,9 @@ Partial Public Class frmMain
     Private Sub btnConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnConnect.Click
 
         ' The port number is the text from the fourth character on, so "COM7" gives 7. Val gives 0
-        ' for non-numeric text and CByte throws above 255. Numbers outside 1 to 32 match no case
-        ' and leave the previous Connection value in place. A missing selection throws here.
-        Select Case CByte(Val(Mid(cmbComPorts.SelectedItem.ToString(), 4)))
+        ' for non-numeric or empty text (no port selected) and CByte throws above 255. Numbers
+        ' outside 1 to 32 match no case and leave the previous Connection value in place.
+        Select Case CByte(Val(Mid(cmbComPorts.Text, 4)))
             Case 1
                 Modbus.Connection = MBAXPLib.enumConnection.PC_COM1
             Case 2
@@ -128,7 +128,7 @@ Partial Public Class frmMain
             grpParams.Enabled = True
             ' This is parsed the same way as the Select Case above, so it holds the port number
             ' actually selected, or 0 for non-numeric text.
-            LastComPort = CByte(Val(Mid(cmbComPorts.SelectedItem.ToString(), 4)))
+            LastComPort = CByte(Val(Mid(cmbComPorts.Text, 4)))
             lblDBG.Visible = True
 
             'read the parameters for the speed command drop down

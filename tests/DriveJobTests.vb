@@ -43,6 +43,18 @@ Public Class DriveJobTests
                       Assert.Equal({255, 20, 30, 4000, 500, 1000}, {registers(4), registers(6), registers(8), registers(10), registers(12), registers(14)})
                       Assert.Equal(1, registers(1))
                       Assert.Equal(1 * 256 + 255, registers(0))
+
+                      SyncLock drive.Slaves
+                          drive.Slaves.Remove(1)
+                      End SyncLock
+                      Using OnceTrue(Function() form.StatusBar.Text = "P Gain Write Fail",
+                                     Sub()
+                                         SyncLock drive.Slaves
+                                             drive.Slaves(1) = registers
+                                         End SyncLock
+                                     End Sub)
+                          Assert.Equal({"Write Failed, Please try again..."}, Answering(Ok, Sub() form.btnWriteParams.PerformClick()))
+                      End Using
                   End Sub)
     End Sub
 

@@ -30,6 +30,14 @@ Public Class ModbusTests
                      form.btnConnect.PerformClick()
                      Assert.Equal("Open connection failed", form.lblStatus.Text)
                      Assert.Equal("Connect", form.btnConnect.Text)
+
+                     form.cmbComPorts.SelectedIndex = -1
+                     Raise(form.cmbComPorts, "OnClick", EventArgs.Empty)
+                     Assert.Equal(If(form.cmbComPorts.Items.Count > 0, 0, -1), form.cmbComPorts.SelectedIndex)
+                     form.cmbComPorts.SelectedIndex = -1
+                     form.lblStatus.Text = ""
+                     form.btnConnect.PerformClick()
+                     Assert.Equal("Open connection failed", form.lblStatus.Text)
                  End Sub)
     End Sub
 
