@@ -85,7 +85,7 @@ Partial Public Class frmMain
         ' Each call clamps its box to its allowed range, so a zeroed address box becomes 1.
         TxtPP_Gain_Validated(Nothing, Nothing)
         TxtPFFGain_Validated(Nothing, Nothing)
-        TxtPDGain_Validated(Nothing, Nothing)
+        TxtPIGain_Validated(Nothing, Nothing)
         TxtSLVAddr_Validated(Nothing, Nothing)
         TxtEncPPR_Validated(Nothing, Nothing)
         TxtMotionAcceleration_Validated(Nothing, Nothing)

@@ -339,7 +339,7 @@ Partial Public Class frmMain
         TxtPFFGain.SelectAll()
     End Sub
 
-    Private Sub TxtPDGain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPIGain.Click
+    Private Sub TxtPIGain_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPIGain.Click
         TxtPIGain.SelectAll()
     End Sub
 
@@ -418,13 +418,13 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub TxtPDGain_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtPIGain.KeyPress
+    Private Sub TxtPIGain_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TxtPIGain.KeyPress
         If Not Char.IsNumber(e.KeyChar) AndAlso Not Char.IsControl(e.KeyChar) AndAlso e.KeyChar <> "-" AndAlso e.KeyChar <> "." Then
             e.KeyChar = ControlChars.NullChar
         End If
         If Asc(e.KeyChar) = 13 Then
             'hit enter
-            TxtPDGain_Validated(Nothing, Nothing)
+            TxtPIGain_Validated(Nothing, Nothing)
             'Write data to controller
             If Modbus.IsConnected = True Then
                 X = -Modbus.PresetSingleRegister(8, Current_Slave_ID, 6, 1) 'no interrupt
@@ -593,7 +593,7 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub TxtPDGain_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPIGain.Validated
+    Private Sub TxtPIGain_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TxtPIGain.Validated
         TxtPIGain.Text = ValidateTextbox(TxtPIGain.Text)
         If Val(TxtPIGain.Text) <= 0 Then
             TxtPIGain.Text = 0

@@ -276,7 +276,7 @@ Partial Public Class frmMain
         ' either argument.
         TxtPP_Gain_Validated(Nothing, Nothing)
         TxtPFFGain_Validated(Nothing, Nothing)
-        TxtPDGain_Validated(Nothing, Nothing)
+        TxtPIGain_Validated(Nothing, Nothing)
         TxtSLVAddr_Validated(Nothing, Nothing)
         TxtEncPPR_Validated(Nothing, Nothing)
         GlobalVars.RefreshDelay = 100
@@ -349,7 +349,7 @@ Partial Public Class frmMain
 
         TxtPP_Gain_Validated(Nothing, Nothing)
         TxtPFFGain_Validated(Nothing, Nothing)
-        TxtPDGain_Validated(Nothing, Nothing)
+        TxtPIGain_Validated(Nothing, Nothing)
         TxtSLVAddr_Validated(Nothing, Nothing)
         TxtEncPPR_Validated(Nothing, Nothing)
 
@@ -440,7 +440,7 @@ Partial Public Class frmMain
 
                 System.Threading.Thread.Sleep(k)
 
-                TxtPDGain_Validated(Nothing, Nothing)
+                TxtPIGain_Validated(Nothing, Nothing)
 
                 GlobalVars.X = Modbus.PresetSingleRegister(8, GlobalVars.Current_Slave_ID, 6, 1)
                 Modbus.Register(8, 0) = Val(ValidateTextbox(TxtPIGain.Text))
