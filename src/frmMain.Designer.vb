@@ -79,8 +79,8 @@ Partial Class frmMain
         Me.lblAnalogMode = New System.Windows.Forms.Label()
         Me.lblModbusError = New System.Windows.Forms.Label()
         Me.lblDBG = New System.Windows.Forms.Label()
-        Me.lblInputModeByte = New System.Windows.Forms.Label()
         Me.lblInputControlByte = New System.Windows.Forms.Label()
+        Me.lblInputModeByte = New System.Windows.Forms.Label()
         Me.PBoxRhinoMc = New System.Windows.Forms.PictureBox()
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip()
         Me.FileToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
@@ -740,19 +740,19 @@ Partial Class frmMain
         Me.lblDBG.Text = ""
         Me.lblDBG.Visible = False
         '
-        'lblInputModeByte
-        '
-        Me.lblInputModeByte.Location = New System.Drawing.Point(590, 465)
-        Me.lblInputModeByte.Name = "lblInputModeByte"
-        Me.lblInputModeByte.Text = ""
-        Me.lblInputModeByte.AutoSize = True
-        '
         'lblInputControlByte
         '
-        Me.lblInputControlByte.Location = New System.Drawing.Point(590, 485)
+        Me.lblInputControlByte.Location = New System.Drawing.Point(590, 465)
         Me.lblInputControlByte.Name = "lblInputControlByte"
         Me.lblInputControlByte.Text = ""
         Me.lblInputControlByte.AutoSize = True
+        '
+        'lblInputModeByte
+        '
+        Me.lblInputModeByte.Location = New System.Drawing.Point(590, 485)
+        Me.lblInputModeByte.Name = "lblInputModeByte"
+        Me.lblInputModeByte.Text = ""
+        Me.lblInputModeByte.AutoSize = True
         '
         'PBoxRhinoMc
         '
@@ -931,8 +931,8 @@ Partial Class frmMain
         Me.Controls.Add(Me.BtnStopSearch)
         Me.Controls.Add(Me.lblSlaveSearchDisplay)
         Me.Controls.Add(Me.PBoxRhinoMc)
-        Me.Controls.Add(Me.lblInputControlByte)
         Me.Controls.Add(Me.lblInputModeByte)
+        Me.Controls.Add(Me.lblInputControlByte)
         Me.Controls.Add(Me.lblDBG)
         Me.Controls.Add(Me.lblModbusError)
         Me.Controls.Add(Me.lblAnalogMode)

@@ -41,8 +41,8 @@ Partial Class frmMain
     Friend WithEvents BtnJogPlus As System.Windows.Forms.Button
     Friend WithEvents grpSpeedControl As System.Windows.Forms.GroupBox
     Friend WithEvents lblModbusError As System.Windows.Forms.Label
-    Friend WithEvents lblInputModeByte As System.Windows.Forms.Label
     Friend WithEvents lblInputControlByte As System.Windows.Forms.Label
+    Friend WithEvents lblInputModeByte As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
 End Class

@@ -137,9 +137,8 @@ Partial Public Class frmMain
 
             btnEnableDisableMotor.Enabled = True
 
-            ' lblInputControlByte shows the mode byte and lblInputModeByte shows the control byte.
-            lblInputControlByte.Text = "Input Mode Byte : " + tmpMode.Substring(0, 2)
-            lblInputModeByte.Text = "Input Control Byte : " + tmpMode.Substring(2)
+            lblInputModeByte.Text = "Input Mode Byte : " + tmpMode.Substring(0, 2)
+            lblInputControlByte.Text = "Input Control Byte : " + tmpMode.Substring(2)
 
             GlobalVars.ModeSelectioExecuteModbus = True
         End If
