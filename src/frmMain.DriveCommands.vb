@@ -358,10 +358,10 @@ parameters_clear_up:
     End Sub
 
     Private Sub BtnAccPlus_Click(sender As Object, e As EventArgs) Handles BtnAccPlus.Click
-        Dim TempMotionSpeed As Integer = Val(TxtMotionAcceleration.Text)
+        Dim TempMotionAcceleration As Integer = Val(TxtMotionAcceleration.Text)
         ' The acceleration goes to register 12 after the same 0..65535 clamp as the speed.
-        TempMotionSpeed += 500
-        TxtMotionAcceleration.Text = TempMotionSpeed
+        TempMotionAcceleration += 500
+        TxtMotionAcceleration.Text = TempMotionAcceleration
         ValidateTextbox(TxtMotionAcceleration.Text)
         TxtMotionAcceleration_Validated(Nothing, Nothing)
 
@@ -376,9 +376,9 @@ parameters_clear_up:
     End Sub
 
     Private Sub BtnAccMinus_Click(sender As Object, e As EventArgs) Handles BtnAccMinus.Click
-        Dim TempMotionSpeed As Integer = Val(TxtMotionAcceleration.Text)
-        TempMotionSpeed -= 500
-        TxtMotionAcceleration.Text = TempMotionSpeed
+        Dim TempMotionAcceleration As Integer = Val(TxtMotionAcceleration.Text)
+        TempMotionAcceleration -= 500
+        TxtMotionAcceleration.Text = TempMotionAcceleration
         ValidateTextbox(TxtMotionAcceleration.Text)
         TxtMotionAcceleration_Validated(Nothing, Nothing)
 

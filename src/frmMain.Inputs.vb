@@ -145,13 +145,13 @@ Partial Public Class frmMain
         OpenDlg.Filter = "Rhino 2303 Files (*.rma)|*.rma"
 
         If OpenDlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
-            Dim https As IO.StreamReader
+            Dim objReader As IO.StreamReader
             Dim Data As String = ""
             Dim AData() As String
 
-            https = New IO.StreamReader(OpenDlg.FileName)
-            Data = https.ReadToEnd
-            https.Close()
+            objReader = New IO.StreamReader(OpenDlg.FileName)
+            Data = objReader.ReadToEnd
+            objReader.Close()
 
             AData = Data.Split("-")
 
@@ -203,8 +203,8 @@ Partial Public Class frmMain
     Public Function SaveTextToFile(ByVal strData As String, ByVal FullPath As String, Optional ByVal ErrInfo As String = "") As Boolean
         Dim bAns As Boolean = False
         Try
-            Using objReader As New System.IO.StreamWriter(FullPath)
-                objReader.Write(strData)
+            Using objWriter As New System.IO.StreamWriter(FullPath)
+                objWriter.Write(strData)
             End Using
             bAns = True
         Catch Ex As Exception
@@ -265,7 +265,7 @@ Partial Public Class frmMain
 
     Private Sub LoadSettings()
         'For App settings
-        Dim https As IO.StreamReader
+        Dim objReader As IO.StreamReader
         Dim Data As String = ""
         Dim AData() As String
 
@@ -273,9 +273,9 @@ Partial Public Class frmMain
         ' value instead of raising an error.
         On Error Resume Next
 
-        https = New IO.StreamReader(Settingsfile)
-        Data = https.ReadToEnd
-        https.Close()
+        objReader = New IO.StreamReader(Settingsfile)
+        Data = objReader.ReadToEnd
+        objReader.Close()
 
         ' Splitting on vbCr leaves the vbLf of each vbCrLf at the start of the next line. The
         ' check below strips it.

@@ -395,8 +395,8 @@ Partial Public Class frmMain
             btnRestartDrive.Enabled = False
 
             ' Each register write is separated by 100 ms.
-            Dim k As Short = 100
-            System.Threading.Thread.Sleep(k)
+            Dim WriteSleep As Short = 100
+            System.Threading.Thread.Sleep(WriteSleep)
 
             ' Each write overwrites this flag, so the register 0 write below also checks
             ' WriteSummary, where every failed write is listed.
@@ -420,7 +420,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "P Gain Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 TxtPFFGain_Validated(Nothing, Nothing)
 
@@ -437,7 +437,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "FF Gain Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 TxtPIGain_Validated(Nothing, Nothing)
 
@@ -454,7 +454,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "I Gain Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 TxtEncPPR_Validated(Nothing, Nothing)
 
@@ -471,7 +471,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "Lines Per Rotation Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 ValidateTextbox(TxtMotionSpeed.Text)
                 TxtMotionSpeed_Validated(Nothing, Nothing)
@@ -489,7 +489,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "Speed Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 TxtMotionAcceleration_Validated(Nothing, Nothing)
 
@@ -506,7 +506,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "Acceleration Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 TxtSLVAddr_Validated(Nothing, Nothing)
 
@@ -529,7 +529,7 @@ Partial Public Class frmMain
                     StatusBar.Text = "Slave ID Write Fail"
                 End If
 
-                System.Threading.Thread.Sleep(k)
+                System.Threading.Thread.Sleep(WriteSleep)
 
                 If WriteSuccessFlag And Not WriteSummary.Contains("Fail") Then
                     GlobalVars.X = Modbus.PresetSingleRegister(8, GlobalVars.Current_Slave_ID, 0, 1)
