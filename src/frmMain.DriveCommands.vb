@@ -62,16 +62,16 @@ Partial Public Class frmMain
     Private Sub TmrMotionTest_Tick(sender As System.Object, e As System.EventArgs) Handles TmrMotionTest.Tick
 
     End Sub
-    Private Sub CmbSlaveAddress_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbSlaveAddress.SelectedIndexChanged
+    Private Sub CmbSlaveAddress_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles CmbSlaveAddress.SelectedIndexChanged
 
         ' During a scan only the target ID follows the combo. Clearing the fields and reading
         ' parameters is left for a real user selection.
-        If searchSlaveFlag = True Then
+        If SearchSlaveFlag = True Then
             ' Combo index 0 is slave ID 1, so IDs run from 1 to the number of items.
-            Current_Slave_ID = cmbSlaveAddress.SelectedIndex + 1
+            Current_Slave_ID = CmbSlaveAddress.SelectedIndex + 1
             Exit Sub
         End If
-        Current_Slave_ID = cmbSlaveAddress.SelectedIndex + 1
+        Current_Slave_ID = CmbSlaveAddress.SelectedIndex + 1
         LastSlaveId = Current_Slave_ID
         TxtPP_Gain.Text = "0"
         TxtPIGain.Text = "0"
@@ -102,7 +102,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub BtnSearchAvailableSlaves_Click(sender As System.Object, e As System.EventArgs) Handles BtnSearchAvailableSlaves.Click
-        Dim cslaveAddress As Byte = cmbSlaveAddress.SelectedIndex
+        Dim cslaveAddress As Byte = CmbSlaveAddress.SelectedIndex
         ' Keep the caller's timeout so normal polling gets it back after the scan.
         Dim OrigTimeout As Integer = Modbus.Timeout
 
@@ -131,7 +131,7 @@ Partial Public Class frmMain
             cmbAvailableSlaves.Items.Clear()
             ' While this flag is set, a change of slave selection only moves Current_Slave_ID, and
             ' cmbAvailableSlaves changes are ignored, so the scan does not start parameter reads.
-            searchSlaveFlag = True
+            SearchSlaveFlag = True
             StatusBar.Text = ""
             ' A Byte counter is fine up to 247; an upper bound of 255 would overflow on the last
             ' increment.
@@ -182,8 +182,8 @@ Partial Public Class frmMain
         Modbus.Timeout = OrigTimeout
         ' The flag is cleared before the index is restored, so if the index actually changes, the
         ' handler does its full field reset and parameter read.
-        searchSlaveFlag = False
-        cmbSlaveAddress.SelectedIndex = cslaveAddress
+        SearchSlaveFlag = False
+        CmbSlaveAddress.SelectedIndex = cslaveAddress
         BtnStopSearch.Visible = False
         lblSlaveSearchDisplay.Visible = False
         Dim totalSlaves As Byte
@@ -211,17 +211,17 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub cmbAvailableSlaves_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbAvailableSlaves.SelectedIndexChanged
-        If searchSlaveFlag = False Then
+        If SearchSlaveFlag = False Then
             ' This reverses the mapping in CmbSlaveAddress_SelectedIndexChanged: found slave 5
             ' selects index 4.
-            cmbSlaveAddress.SelectedIndex = Val(cmbAvailableSlaves.SelectedItem.ToString) - 1
+            CmbSlaveAddress.SelectedIndex = Val(cmbAvailableSlaves.SelectedItem.ToString) - 1
         End If
     End Sub
 
-    Private Sub CmbPollDelay_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles cmbPollDelay.SelectedIndexChanged
+    Private Sub CmbPollDelay_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles CmbPollDelay.SelectedIndexChanged
         ' Selection changes made while the form starts up do not reconfigure Modbus.
         If StartupFinished Then
-            refreshDelay = Val(cmbPollDelay.SelectedItem)
+            RefreshDelay = Val(CmbPollDelay.SelectedItem)
             ModbusConfigs()
         End If
     End Sub
@@ -520,7 +520,7 @@ parameters_clear_up:
             If Modbus.IsConnected Then
 
                 If cmbModeSelection.SelectedIndex = 1 Then
-                    If lastDirCommand = &H9 Then
+                    If LastDirCommand = &H9 Then
                         tempCommand += "09"
                     Else
                         tempCommand += "01"
@@ -543,7 +543,7 @@ parameters_clear_up:
         Else
             If Modbus.IsConnected Then
                 If cmbModeSelection.SelectedIndex = 1 Then
-                    If lastDirCommand = &H9 Then
+                    If LastDirCommand = &H9 Then
                         ' Disabling sends the enable value minus one: 09 becomes 08 and 01 becomes
                         ' 00. This keeps the direction chosen by BtnChangeDirection_Click.
                         tempCommand += "08"
@@ -571,15 +571,15 @@ parameters_clear_up:
         If Modbus.IsConnected Then
             ModbusDisableReadHandles()
             X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
-            ' lastDirCommand only toggles between &H1 and &H9. BtnEnableDisableMotor_Click reads
+            ' LastDirCommand only toggles between &H1 and &H9. BtnEnableDisableMotor_Click reads
             ' it, so the chosen direction survives a disable and re-enable.
-            If lastDirCommand = &H1 Then
-                lastDirCommand = &H9
+            If LastDirCommand = &H1 Then
+                LastDirCommand = &H9
                 ' The string is converted implicitly to &H0109 = 265. It differs from &H0101 = 257
                 ' only in bit 3 (value 8).
                 Modbus.set_Register(8, 0, "&H0109")
             Else
-                lastDirCommand = &H1
+                LastDirCommand = &H1
                 Modbus.set_Register(8, 0, "&H0101")
             End If
             Modbus.UpdateOnce(8)

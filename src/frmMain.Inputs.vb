@@ -258,7 +258,7 @@ Partial Public Class frmMain
             Data = Data & "MotionAcc=" & TxtMotionAcceleration.Text & vbCrLf
             Data = Data & "HS_Mode=" & chkHSMode.Checked & vbCrLf
 
-            SaveTextToFile(Data, Settingsfile, "")
+            SaveTextToFile(Data, SettingsFile, "")
         End If
 
     End Sub
@@ -273,7 +273,7 @@ Partial Public Class frmMain
         ' value instead of raising an error.
         On Error Resume Next
 
-        objReader = New IO.StreamReader(Settingsfile)
+        objReader = New IO.StreamReader(SettingsFile)
         Data = objReader.ReadToEnd
         objReader.Close()
 
