@@ -144,7 +144,7 @@ Partial Public Class frmMain
 
                     Exit For
                 End If
-                StatusBar.Text = StatusBar.Text + "  Seaching for Slave Add. " + CStr(slaveAddresses) + Chr(9) + _
+                StatusBar.Text = StatusBar.Text + "  Seaching for Slave Add. " + CStr(slaveAddresses) + vbTab + _
                                 ". Total " + CStr(cmbAvailableSlaves.Items.Count) + " Devices Found."
                 X = Modbus.ReadHoldingRegisters(3, slaveAddresses, 1, 1, 1)
                 Modbus.UpdateOnce(3)
@@ -265,7 +265,7 @@ Partial Public Class frmMain
                 If Modbus.IsConnected Then
                     ' Register 4 is written with 0 first, and only a confirmed write leads on to
                     ' the slave ID write to register 0.
-                    X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 4, 1)
+                    X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 4, 1)
                     Modbus.set_Register(8, 0, 0) ' reset parameters to default slaveid = 0B
                     Modbus.UpdateOnce(8)
                     If WaitForSendOk(8) Then
@@ -277,7 +277,7 @@ Partial Public Class frmMain
                     End If
                     If sendOk Then
                         System.Threading.Thread.Sleep(ControlSleep)
-                        X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 0, 1)
+                        X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 0, 1)
                         ' For slave ID 11, Hex gives B, so the string handed to
                         ' AddZerosToHexString is BFF: the slave ID sits above a low byte of FF.
                         Modbus.set_Register(8, 0, CUInt("&H" & AddZerosToHexString(Hex(Current_Slave_ID) & "FF")))
@@ -333,7 +333,7 @@ parameters_clear_up:
         ValidateTextbox(TxtMotionSpeed.Text)
         TxtMotionSpeed_Validated(Nothing, Nothing)
         If (Modbus.IsConnected) Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 14, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 14, 1)
             Modbus.set_Register(8, 0, Val(ValidateTextbox(TxtMotionSpeed.Text)))
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -349,7 +349,7 @@ parameters_clear_up:
         TxtMotionSpeed_Validated(Nothing, Nothing)
 
         If (Modbus.IsConnected) Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 14, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 14, 1)
             Modbus.set_Register(8, 0, Val(ValidateTextbox(TxtMotionSpeed.Text)))
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -366,7 +366,7 @@ parameters_clear_up:
         TxtMotionAcceleration_Validated(Nothing, Nothing)
 
         If (Modbus.IsConnected) Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 12, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 12, 1)
             Modbus.set_Register(8, 0, Val(ValidateTextbox(TxtMotionAcceleration.Text)))
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -383,7 +383,7 @@ parameters_clear_up:
         TxtMotionAcceleration_Validated(Nothing, Nothing)
 
         If (Modbus.IsConnected) Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 12, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 12, 1)
             Modbus.set_Register(8, 0, Val(ValidateTextbox(TxtMotionAcceleration.Text)))
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -398,7 +398,7 @@ parameters_clear_up:
     ''' </summary>
     Private Sub BtnStop_Click(sender As Object, e As EventArgs) Handles BtnStop.Click
         If Modbus.IsConnected Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
             Modbus.set_Register(8, 0, &H701)
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -408,7 +408,7 @@ parameters_clear_up:
 
     Private Sub BtnEStop_Click(sender As Object, e As EventArgs) Handles BtnEStop.Click
         If Modbus.IsConnected Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
             Modbus.set_Register(8, 0, &H700)
             Modbus.UpdateOnce(8)
             WaitForSendOk(8)
@@ -457,7 +457,7 @@ parameters_clear_up:
             ' written to the drive.
             If (ModeSelectioExecuteModbus) And Modbus.IsConnected Then
                 ModbusDisableReadHandles()
-                X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+                X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
                 Modbus.set_Register(8, 0, &H1)
                 Modbus.UpdateOnce(8)
                 WaitForSendOk(8)
@@ -475,7 +475,7 @@ parameters_clear_up:
             grpSpeedControl.Visible = True
             If (ModeSelectioExecuteModbus) And Modbus.IsConnected Then
                 ModbusDisableReadHandles()
-                X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+                X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
                 Modbus.set_Register(8, 0, &H101)
                 Modbus.UpdateOnce(8)
                 WaitForSendOk(8)
@@ -488,7 +488,7 @@ parameters_clear_up:
             lblAnalogMode.Visible = False
             If (ModeSelectioExecuteModbus) And Modbus.IsConnected Then
                 ModbusDisableReadHandles()
-                X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+                X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
                 Modbus.set_Register(8, 0, &H201)
                 Modbus.UpdateOnce(8)
                 WaitForSendOk(8)
@@ -529,7 +529,7 @@ parameters_clear_up:
                     tempCommand += "01"
                 End If
                 ModbusDisableReadHandles()
-                X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+                X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
                 ' The high byte is the mode index and the low byte the run command. Example: speed
                 ' mode plus 09 gives &H0109 = 265, and position mode plus 01 gives &H0201 = 513,
                 ' matching what the mode combo sends. With no mode selected the prefix stays
@@ -555,7 +555,7 @@ parameters_clear_up:
                 End If
                 ModbusDisableReadHandles()
 
-                X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+                X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
                 Modbus.set_Register(8, 0, CUInt(tempCommand))
                 Modbus.UpdateOnce(8)
                 WaitForSendOk(8)
@@ -570,7 +570,7 @@ parameters_clear_up:
     Private Sub BtnChangeDirection_Click(sender As Object, e As EventArgs) Handles btnChangeDirection.Click
         If Modbus.IsConnected Then
             ModbusDisableReadHandles()
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
             ' LastDirCommand only toggles between &H1 and &H9. BtnEnableDisableMotor_Click reads
             ' it, so the chosen direction survives a disable and re-enable.
             If LastDirCommand = &H1 Then
@@ -591,7 +591,7 @@ parameters_clear_up:
 
     Private Sub BtnRestartDrive_Click(sender As Object, e As EventArgs) Handles btnRestartDrive.Click
         If Modbus.IsConnected Then
-            X = Modbus.PresetSingleRegister(8, CShort(Current_Slave_ID), 2, 1)
+            X = Modbus.PresetSingleRegister(8, Current_Slave_ID, 2, 1)
             Modbus.set_Register(8, 0, &H900)
 
             Modbus.UpdateOnce(8)
