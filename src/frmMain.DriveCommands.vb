@@ -102,7 +102,7 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub BtnSearchAvailableSlaves_Click(sender As System.Object, e As System.EventArgs) Handles BtnSearchAvailableSlaves.Click
-        Dim cslaveAddress As Byte = CmbSlaveAddress.SelectedIndex
+        Dim OrigSlaveIndex As Byte = CmbSlaveAddress.SelectedIndex
         ' Keep the caller's timeout so normal polling gets it back after the scan.
         Dim OrigTimeout As Integer = Modbus.Timeout
 
@@ -183,7 +183,7 @@ Partial Public Class frmMain
         ' The flag is cleared before the index is restored, so if the index actually changes, the
         ' handler does its full field reset and parameter read.
         SearchSlaveFlag = False
-        CmbSlaveAddress.SelectedIndex = cslaveAddress
+        CmbSlaveAddress.SelectedIndex = OrigSlaveIndex
         BtnStopSearch.Visible = False
         lblSlaveSearchDisplay.Visible = False
         Dim totalSlaves As Byte

@@ -583,17 +583,17 @@ Partial Public Class frmMain
     ''' to 2147483648 (0x80000000) or 2147483647.
     ''' </summary>
     Private Sub DoMotion(ByVal Steps As String)
-        Dim ReadByte As Long
+        Dim StepCount As Long
         Dim SendCommand As UInteger
-        Dim SendLowByte As UInt16
-        Dim SendHighByte As UInt16
+        Dim SendLowWord As UInt16
+        Dim SendHighWord As UInt16
 
-        ReadByte = Val(Steps)
-        If (ReadByte < 0 And ReadByte >= -2147483648) Then
-            SendCommand = 4294967296 - (ReadByte * -1)
-        ElseIf (ReadByte >= 0 And ReadByte <= 2147483647) Then
-            SendCommand = CType(ReadByte, UInteger)
-        ElseIf ReadByte < 0 Then
+        StepCount = Val(Steps)
+        If (StepCount < 0 And StepCount >= -2147483648) Then
+            SendCommand = 4294967296 - (StepCount * -1)
+        ElseIf (StepCount >= 0 And StepCount <= 2147483647) Then
+            SendCommand = StepCount
+        ElseIf StepCount < 0 Then
             SendCommand = 2147483648
         Else
             SendCommand = 2147483647
@@ -603,17 +603,17 @@ Partial Public Class frmMain
         Dim low As String = getHexStringFromByte(bytes(1)) + getHexStringFromByte(bytes(0))
         Dim high As String = getHexStringFromByte(bytes(3)) + getHexStringFromByte(bytes(2))
         ' Four hex digits always fit a UInt16, e.g. "&H86A0" gives 34464.
-        SendLowByte = "&H" + low
-        SendHighByte = "&H" + high
-        StatusBar.Text = "M " + SendCommand.ToString + " : " + SendLowByte.ToString + "," + SendHighByte.ToString + " - " + low + "," + high
+        SendLowWord = "&H" + low
+        SendHighWord = "&H" + high
+        StatusBar.Text = "M " + SendCommand.ToString + " : " + SendLowWord.ToString + "," + SendHighWord.ToString + " - " + low + "," + high
 
         'Run Motion Program
         GlobalVars.X = Modbus.PresetSingleRegister(8, GlobalVars.Current_Slave_ID, 16, 1)
-        Modbus.Register(8, 0) = SendLowByte
+        Modbus.Register(8, 0) = SendLowWord
         Modbus.UpdateOnce(8)
         WaitForSendOk(8)
         GlobalVars.X = Modbus.PresetSingleRegister(8, GlobalVars.Current_Slave_ID, 18, 10)
-        Modbus.Register(8, 0) = SendHighByte
+        Modbus.Register(8, 0) = SendHighWord
         Modbus.UpdateOnce(8)
         WaitForSendOk(8)
         ' 513 is 0x0201, which the handle 4 decoding reads as mode byte 02 (Position) and control
