@@ -126,8 +126,7 @@ Module GlobalVars
             returnstring = "0"
         End If
 
-        Dim result As String = StrReverse(returnstring)
-        Return result
+        Return StrReverse(returnstring)
 
     End Function
 End Module
